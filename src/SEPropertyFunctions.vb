@@ -624,11 +624,11 @@ Module SEPropertyFunctions
 
     ''' <summary>
     ''' ReleaseComObject decrements the runtime wrapper's reference count, so the object must
-    ''' not be used by the caller afterwards. Nothing is skipped, and a non-COM object makes
-    ''' ReleaseComObject throw.
+    ''' not be used by the caller afterwards. Nothing and an object that is no COM object are
+    ''' skipped.
     ''' </summary>
-    Private Sub ReleaseCOM(ByVal this As Object)
-        If (Not this Is Nothing) Then
+    Friend Sub ReleaseCOM(ByVal this As Object)
+        If (Not this Is Nothing) AndAlso Runtime.InteropServices.Marshal.IsComObject(this) Then
             Runtime.InteropServices.Marshal.ReleaseComObject(this)
         End If
     End Sub
