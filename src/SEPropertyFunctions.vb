@@ -78,14 +78,14 @@ Module SEPropertyFunctions
     ''' <summary>
     ''' Compared with the Type.Name of the value passed to SetDocCustomProperty.
     ''' </summary>
-    Public Const TYPE_NAME_Long = "Long"
-    Public Const TYPE_NAME_Short = "Short"
-    Public Const TYPE_NAME_Integer = "Integer"
+    Public Const TYPE_NAME_Long = "Int64"
+    Public Const TYPE_NAME_Short = "Int16"
+    Public Const TYPE_NAME_Integer = "Int32"
     Public Const TYPE_NAME_Double = "Double"
     Public Const TYPE_NAME_Single = "Single"
     Public Const TYPE_NAME_Boolean = "Boolean"
     Public Const TYPE_NAME_String = "String"
-    Public Const TYPE_NAME_Date = "Date"
+    Public Const TYPE_NAME_Date = "DateTime"
 
     ''' <summary>
     ''' Returns "" on any failure and never throws, because the outer catch swallows everything.
