@@ -6,14 +6,12 @@ Imports SolidEdgeFramework_PBU
 Namespace SolidEdgeAssembly_PBU
 
     Public Class AssemblyDocument
-        Public ReadOnly Property FullName As String
-        Public ReadOnly Property Type As DocumentTypeConstants = DocumentTypeConstants.igAssemblyDocument
-        Public Property InPlaceActivated As Boolean
-        Public ReadOnly Property Properties As New PropertySets
+        Inherits Document
+
         Public ReadOnly Property Occurrences As New Occurrences
 
         Public Sub New(ByVal FullName As String)
-            Me.FullName = FullName
+            MyBase.New(FullName, DocumentTypeConstants.igAssemblyDocument)
         End Sub
     End Class
 
@@ -22,34 +20,51 @@ Namespace SolidEdgeAssembly_PBU
     End Class
 
     ''' <summary>
-    ''' A document placed in an assembly. A sub-assembly's sub-occurrences are made once, so
-    ''' that a visibility once set stays.
+    ''' What an occurrence and a sub-occurrence share: the placed document, its visibility and,
+    ''' for a sub-assembly, its sub-occurrences, made once so that a visibility once set stays.
     ''' </summary>
-    Public Class Occurrence
+    Public MustInherit Class PlacedDocument
         Private m_SubOccurrences As SubOccurrences
-        Public ReadOnly Property OccurrenceDocument As Object
+        Protected ReadOnly Document As Object
         Public Property Visible As Boolean = True
 
-        Public Sub New(ByVal Document As Object)
-            OccurrenceDocument = Document
+        Protected Sub New(ByVal Document As Object)
+            Me.Document = Document
         End Sub
-
-        Public ReadOnly Property OccurrenceFileName As String
-            Get
-                Return OccurrenceDocument.FullName
-            End Get
-        End Property
 
         Public ReadOnly Property Subassembly As Boolean
             Get
-                Return TypeOf OccurrenceDocument Is AssemblyDocument
+                Return TypeOf Document Is AssemblyDocument
             End Get
         End Property
 
         Public ReadOnly Property SubOccurrences As SubOccurrences
             Get
-                If m_SubOccurrences Is Nothing Then m_SubOccurrences = New SubOccurrences(OccurrenceDocument)
+                If m_SubOccurrences Is Nothing Then m_SubOccurrences = New SubOccurrences(Document)
                 Return m_SubOccurrences
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A document placed in an assembly.
+    ''' </summary>
+    Public Class Occurrence
+        Inherits PlacedDocument
+
+        Public Sub New(ByVal Document As Object)
+            MyBase.New(Document)
+        End Sub
+
+        Public ReadOnly Property OccurrenceDocument As Object
+            Get
+                Return Document
+            End Get
+        End Property
+
+        Public ReadOnly Property OccurrenceFileName As String
+            Get
+                Return Document.FullName
             End Get
         End Property
     End Class
@@ -66,31 +81,19 @@ Namespace SolidEdgeAssembly_PBU
         End Sub
     End Class
 
+    ''' <summary>
+    ''' A document placed in a sub-assembly, as that sub-assembly is placed in the assembly.
+    ''' </summary>
     Public Class SubOccurrence
-        Private ReadOnly m_Document As Object
-        Private m_SubOccurrences As SubOccurrences
-        Public Property Visible As Boolean = True
+        Inherits PlacedDocument
 
         Friend Sub New(ByVal Document As Object)
-            m_Document = Document
+            MyBase.New(Document)
         End Sub
 
         Public ReadOnly Property SubOccurrenceFileName As String
             Get
-                Return m_Document.FullName
-            End Get
-        End Property
-
-        Public ReadOnly Property Subassembly As Boolean
-            Get
-                Return TypeOf m_Document Is AssemblyDocument
-            End Get
-        End Property
-
-        Public ReadOnly Property SubOccurrences As SubOccurrences
-            Get
-                If m_SubOccurrences Is Nothing Then m_SubOccurrences = New SubOccurrences(m_Document)
-                Return m_SubOccurrences
+                Return Document.FullName
             End Get
         End Property
     End Class

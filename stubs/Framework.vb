@@ -61,24 +61,36 @@ Namespace SolidEdgeFramework_PBU
         Public Property Done As Boolean Implements DISECommand.Done
     End Class
 
-    Public Class PartDocument
+    ''' <summary>
+    ''' What the host's documents share; each kind of document fixes its type.
+    ''' </summary>
+    Public MustInherit Class Document
         Public ReadOnly Property FullName As String
-        Public ReadOnly Property Type As DocumentTypeConstants = DocumentTypeConstants.igPartDocument
-        Public Property HardwareFile As Boolean
+        Public ReadOnly Property Type As DocumentTypeConstants
         Public Property InPlaceActivated As Boolean
         Public ReadOnly Property Properties As New PropertySets
 
-        Public Sub New(ByVal FullName As String)
+        Protected Sub New(ByVal FullName As String, ByVal Type As DocumentTypeConstants)
             Me.FullName = FullName
+            Me.Type = Type
+        End Sub
+    End Class
+
+    Public Class PartDocument
+        Inherits Document
+
+        Public Property HardwareFile As Boolean
+
+        Public Sub New(ByVal FullName As String)
+            MyBase.New(FullName, DocumentTypeConstants.igPartDocument)
         End Sub
     End Class
 
     Public Class DraftDocument
-        Public ReadOnly Property FullName As String
-        Public ReadOnly Property Type As DocumentTypeConstants = DocumentTypeConstants.igDraftDocument
+        Inherits Document
 
         Public Sub New(ByVal FullName As String)
-            Me.FullName = FullName
+            MyBase.New(FullName, DocumentTypeConstants.igDraftDocument)
         End Sub
     End Class
 
