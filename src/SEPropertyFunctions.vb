@@ -476,7 +476,7 @@ Module SEPropertyFunctions
                             bDeleteProp = True
                         End If
                     ElseIf (MyType.Name = TYPE_NAME_Date) Then
-                        If CInt(SEProperty.Type) <> SE_Proptype_String Then ' Date
+                        If CInt(SEProperty.Type) <> SE_Proptype_Date Then ' Date
                             bDeleteProp = True
                         End If
                     ElseIf (MyType.Name = TYPE_NAME_Boolean) Then
