@@ -485,11 +485,13 @@ Module SEPropertyFunctions
                         End If
                     End If
 
-                    ' On a type mismatch the property is removed and added again under the
-                    ' same name, so the stored type follows the new value.
+                    ' On a type mismatch the property is removed, added again under the
+                    ' same name and saved, so the stored type follows the new value.
                     If bDeleteProp Then
                         SEProperty.Delete()
                         SEProperty = SEProperties.Add(PropName, PropValue)
+                        bPropertiesSaved = True
+                        SEProperties.Save()
                     Else
                         ' Values are compared as text. For example, an existing 2.5 and a new
                         ' 2.5 both give "2.5", so nothing is written and Save is not called.

@@ -122,6 +122,11 @@ Namespace SolidEdgeFramework_PBU
         Private m_NextID As Integer = 2
         Public ReadOnly Property Name As String
 
+        ''' <summary>
+        ''' False from a property's creation, change or deletion until Save.
+        ''' </summary>
+        Public Property Saved As Boolean = True
+
         Friend Sub New(ByVal Name As String)
             Me.Name = Name
         End Sub
@@ -152,13 +157,15 @@ Namespace SolidEdgeFramework_PBU
                 Items.Add(Found)
             End If
             Found.Value = Value
+            Saved = False
             Return Found
         End Function
 
         ''' <summary>
-        ''' The stand-in keeps properties in memory only, so there is nothing to write.
+        ''' The stand-in keeps properties in memory only, so Save only marks them saved.
         ''' </summary>
         Public Sub Save()
+            Saved = True
         End Sub
     End Class
 
@@ -198,6 +205,7 @@ Namespace SolidEdgeFramework_PBU
 
         Public Sub Delete()
             m_Parent.Items.Remove(Me)
+            m_Parent.Saved = False
         End Sub
     End Class
 

@@ -54,6 +54,7 @@ Public Class PropertyTests
         Assert.Equal(SE_Proptype_String, Custom.Item("Anzahl").Type)
         Assert.True(SetDocCustomProperty(Part, "Anzahl", 5))
         Assert.Equal(SE_Proptype_Long, Custom.Item("Anzahl").Type)
+        Assert.True(Custom.Saved)
         Assert.True(SetDocCustomProperty(Part, "Anzahl", 7))
         Assert.Equal(7, Custom.Item("Anzahl").Value)
         Assert.True(SetDocCustomProperty(Part, "!Anzahl", ""))
