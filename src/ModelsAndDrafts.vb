@@ -652,7 +652,7 @@ ReleaseAssemblyDoc:
                     End With
                     ' Keys have the form "ItemID/RevID/DatasetFileName". The SortedList keeps all
                     ' drafts of one item next to each other, and FillListView finds them by the
-                    ' "ItemID/RevID" prefix. A duplicate key throws and, through the outer Try,
+                    ' "ItemID/RevID/" prefix. A duplicate key throws and, through the outer Try,
                     ' ends the reading of this file's datasets.
                     DftList.Add(ThisItem.ItemID & "/" & ThisItem.RevID & "/" & Name, DftInfo)
 
@@ -769,7 +769,7 @@ ReleaseAssemblyDoc:
                 ' with the same ID and model name. A model without a draft gets a single row with
                 ' empty draft columns.
                 For ii = 0 To DftList.Count - 1
-                    If DftList.Keys(ii).StartsWith(ThisItemId) Then
+                    If DftList.Keys(ii).StartsWith(ThisItemId & "/") Then
                         DraftName = DftList.Values(ii).DatasetName
                         DraftFileName = DftList.Values(ii).FileName
                         HasDraft = True
