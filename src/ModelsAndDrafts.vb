@@ -307,9 +307,8 @@ Partial Public Class ModelsAndDrafts
 
 
         For i = 0 To ListView1.Items.Count - 1
-            ' Column 4 is the draft file name. It is empty on rows without a draft, so those rows
-            ' are unchecked.
-            If ListView1.Items(i).SubItems(4).Text <> "" Then
+            ' The draft file name is empty on rows without a draft, so those rows are unchecked.
+            If ListView1.Items(i).SubItems(LIST_COL_DRAFTFILENAME).Text <> "" Then
                 ListView1.Items(i).Checked = True
             Else
                 ListView1.Items(i).Checked = False
@@ -807,8 +806,7 @@ ReleaseAssemblyDoc:
         ar = New ArrayList()
 
         For jj = 0 To lvRange - 1
-            ' Column 0 is the ID column.
-            ar.Add(New SortWrapper(ListV.Items(jj), 0))
+            ar.Add(New SortWrapper(ListV.Items(jj), LIST_COL_ID))
         Next
 
         ' After each refill the list is sorted by the ID column ascending, whatever column the

@@ -468,7 +468,7 @@ Module SEPropertyFunctions
                             bDeleteProp = True
                         End If
                     ElseIf ((MyType.Name = TYPE_NAME_Double) Or (MyType.Name = TYPE_NAME_Single)) Then
-                        If CInt(SEProperty.Type) <> 5 Then 'Double
+                        If CInt(SEProperty.Type) <> SE_Proptype_Double Then 'Double
                             bDeleteProp = True
                         End If
                     ElseIf ((MyType.Name = TYPE_NAME_Short) Or (MyType.Name = TYPE_NAME_Integer)) Then
