@@ -581,7 +581,6 @@ ReleaseAssemblyDoc:
         Dim ThisItem As ItemInfo = Nothing
         Dim DftInfo As ItemFileInfo = Nothing
         Dim CacheInfo As FileInfo = Nothing
-        Dim CacheFilepath As String = ""
         Dim Datasets As Object = Nothing
         Dim NumDatasets As Long
         Dim ii As Long
@@ -620,23 +619,20 @@ ReleaseAssemblyDoc:
             ' path first.
             OccList.Add(ModelFilePath.ToLower, ThisItem)
 
-            CacheFilepath = ""
-
             For ii = 0 To NumDatasets - 1
                 ' Dataset names are classified by their ending, ignoring case. Names ending in
                 ' neither "dft" nor "pdf" are ignored.
                 If Datasets(ii).ToString.ToLower.EndsWith("dft") Then
                     ThisItem.HasDraft = True
                     Name = Datasets(ii).ToString
-                    CacheFilepath = Name
                     DftInfo = New ItemFileInfo
                     With DftInfo
                         .ItemID = ThisItem.ItemID
                         .RevID = ThisItem.RevID
                         .Extension = "dft"
 
-                        .FullFileName = sCachePath & "\" & CacheFilepath
-                        .FileName = CacheFilepath
+                        .FullFileName = sCachePath & "\" & Name
+                        .FileName = Name
                         CacheInfo = New System.IO.FileInfo(.FullFileName)
                         ' InCache only reflects whether the file exists in the local cache folder
                         ' now. Rows with InCache are colored green and are not downloaded again.
@@ -658,14 +654,13 @@ ReleaseAssemblyDoc:
                 Else
                     If Datasets(ii).ToString.ToLower.EndsWith("pdf") Then
                         Name = Datasets(ii).ToString
-                        CacheFilepath = Name
                         DftInfo = New ItemFileInfo
                         With DftInfo
                             .ItemID = ThisItem.ItemID
                             .RevID = ThisItem.RevID
                             .Extension = "pdf"
-                            .FullFileName = sCachePath & "\" & CacheFilepath
-                            .FileName = CacheFilepath
+                            .FullFileName = sCachePath & "\" & Name
+                            .FileName = Name
 
                             oTC.GetDatasetNameFromCookie(.FullFileName, .DatasetName)
 
@@ -738,12 +733,10 @@ ReleaseAssemblyDoc:
         Dim DraftFileName As String
         Dim HasDraft As Boolean
         Dim ThisItem As ItemInfo
-        Dim ThisItemId As String
         Dim ThisListItem As ListViewItem
         Dim lvRange As Integer
         Dim ar As ArrayList
         Dim k As Integer
-        Dim DftKeyString As String
         Dim ii, jj As Integer
 
         ListV.Items.Clear()
@@ -751,8 +744,6 @@ ReleaseAssemblyDoc:
         For Each ThisItem In OccList.Values
 
             With ThisItem
-
-                ThisItemId = .ItemID & "/" & .RevID
 
                 If FilterThisElement(ThisItem) Then Continue For
 
@@ -768,7 +759,7 @@ ReleaseAssemblyDoc:
                 ' with the same ID and model name. A model without a draft gets a single row with
                 ' empty draft columns.
                 For ii = 0 To DftList.Count - 1
-                    If DftList.Keys(ii).StartsWith(ThisItemId & "/") Then
+                    If DftList.Keys(ii).StartsWith(Id & "/") Then
                         DraftName = DftList.Values(ii).DatasetName
                         DraftFileName = DftList.Values(ii).FileName
                         HasDraft = True
