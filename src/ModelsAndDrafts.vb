@@ -215,8 +215,8 @@ Partial Public Class ModelsAndDrafts
     Private Sub ListView1_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView1.ColumnClick
         ' Every column must be a ColHeader, as Init adds them. Headers start with ascending True,
         ' so the first click on a column sorts it descending.
-        Dim newItem As ColHeader = CType(ListView1.Columns(e.Column), ColHeader)
-        newItem.ascending = Not newItem.ascending 'flip sort order
+        Dim clickedHeader As ColHeader = CType(ListView1.Columns(e.Column), ColHeader)
+        clickedHeader.ascending = Not clickedHeader.ascending 'flip sort order
 
         Dim lvRange As Integer = ListView1.Items.Count
         ListView1.BeginUpdate() 'update the list as we add items 
@@ -228,7 +228,7 @@ Partial Public Class ModelsAndDrafts
         'sort the ArrayList using a default IComparer implementation
         'SortComparer which is a subclass in SortWrapper
 
-        ar.Sort(0, ar.Count, New SortWrapper.SortComparer(newItem.ascending))
+        ar.Sort(0, ar.Count, New SortWrapper.SortComparer(clickedHeader.ascending))
         ' The same ListViewItem objects are added back, so check state and BackColor survive the
         ' sort.
         ListView1.Items.Clear()
